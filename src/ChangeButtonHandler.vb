@@ -1,0 +1,2 @@
+' ボタンを押したときのハンドラ
+Public Delegate Sub ChangeButtonHandler(ByVal sender As Object, ByVal e As System.EventArgs)
