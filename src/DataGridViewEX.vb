@@ -120,11 +120,14 @@ Public Class DataGridViewEX
                         Columns(i).Width = _columnWidthDouble
                     End If
             End Select
+            g.Dispose()
+            sf.Dispose()
         Next
-        ' New data makes the saved row meaningless, so the flags are reset. A later sort then does
-        ' not try to reselect a row from the old table.
+        ' New data makes the saved row meaningless, so the saved values and flags are reset. A later
+        ' sort then does not try to reselect a row from the old table.
         ClearSelection()
         CurrentCell = Nothing
+        _objBfr = Nothing
         _bolSelectedRow = False
         _bolMouseDown = False
     End Sub
@@ -158,7 +161,7 @@ Public Class DataGridViewEX
         CurrentCell = Nothing
         Try
             Me.Cursor = Cursors.WaitCursor
-            If _bolSelectedRow = True Then
+            If _bolSelectedRow = True AndAlso Not _objBfr Is Nothing Then
                 Dim value As Integer = 0
                 For i As Integer = 0 To RowCount - 1
                     For j As Integer = 0 To ColumnCount - 1
@@ -232,6 +235,7 @@ Public Class DataGridViewEX
                     Case True
                         MyBase.OnMouseDown(e)
                 End Select
+                Exit Sub
             End If
 
             MyBase.OnMouseDown(e)

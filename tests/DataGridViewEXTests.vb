@@ -22,10 +22,14 @@ Public Class DataGridViewEXTests
         _form.Dispose()
     End Sub
 
-    ' The program's grid sees clicks through DataGridView's own mouse handling, which calls OnCellClick.
+    ' The program's grid sees presses and clicks through DataGridView's own mouse handling, which calls these.
+    Private Sub Raise(ByVal method As String, ByVal e As EventArgs)
+        GetType(DataGridViewEX).GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(_grid, New Object() {e})
+    End Sub
+
     Private Sub CellClick(ByVal rowIndex As Integer)
-        GetType(DataGridViewEX).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-            .Invoke(_grid, New Object() {New DataGridViewCellEventArgs(0, rowIndex)})
+        Raise("OnCellClick", New DataGridViewCellEventArgs(0, rowIndex))
     End Sub
 
     <Fact>
@@ -53,12 +57,37 @@ Public Class DataGridViewEXTests
 
     <Fact>
     Public Sub SortSelectsTheSavedRowAgain()
-        _grid.Rows(0).Selected = True
-        CellClick(0)
+        ' A row click saves no values, so a sort before any header press selects no row. Should it
+        ' fail, the grid's error box would wait for a user, so a timer closes it.
+        Using closer As New Timer With {.Interval = 500, .Enabled = True}
+            AddHandler closer.Tick, Sub()
+                                        For Each box As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                            If box IsNot _form Then box.Close()
+                                        Next
+                                    End Sub
+            _grid.Rows(0).Selected = True
+            CellClick(0)
+            _grid.Sort(_grid.Columns("CODE"), ComponentModel.ListSortDirection.Descending)
+        End Using
+        Assert.Equal(0, _grid.SelectedRows.Count)
+
+        _grid.Rows(1).Selected = True
         CellClick(-1)
-        _grid.Sort(_grid.Columns("CODE"), ComponentModel.ListSortDirection.Descending)
+        _grid.Sort(_grid.Columns("CODE"), ComponentModel.ListSortDirection.Ascending)
         Assert.Equal("B", _grid.SelectedRows(0).Cells("CODE").Value)
         Assert.Equal(1, _grid.SelectedRows(0).Index)
+    End Sub
+
+    <Fact>
+    Public Sub HeaderPressReachesTheBaseOnlyWhenResizeIsAllowed()
+        Dim presses As Integer = 0
+        AddHandler _grid.MouseDown, Sub() presses += 1
+        Dim header As New MouseEventArgs(MouseButtons.Left, 1, _grid.RowHeadersWidth + 10, 10, 0)
+        Raise("OnMouseDown", header)
+        Assert.Equal(1, presses)
+        _grid.IsHeaderColumnResize = False
+        Raise("OnMouseDown", header)
+        Assert.Equal(1, presses)
     End Sub
 
 End Class
