@@ -18,19 +18,23 @@ Public Class ReplaceString
 
         Try
             'サイドエフェクトが予測されるので、ここは降順ループ
+            ' Placeholders first become markers, so that no value is searched for placeholders.
             For i As Integer = _changeList.Count - 1 To 0 Step -1
                 idx = i + 1
                 replaceWord = _replaceHeader & idx.ToString
-                ' Single quotes are doubled for SQL literals, so O'Neil becomes O''Neil.
-                changeWord = _changeList(i).Replace("'", "''")
-                temp = temp.Replace(replaceWord, changeWord)
+                temp = temp.Replace(replaceWord, ChrW(0) & idx.ToString & ChrW(0))
             Next
 
-            ' This throws when a placeholder has no value, and also when a substituted value
-            ' itself contains the header.
+            ' This throws when a placeholder has no value.
             If temp.IndexOf(_replaceHeader) <> -1 Then
                 Throw New Exception("置換する文字列が足りません。")
             End If
+
+            For i As Integer = 0 To _changeList.Count - 1
+                ' Single quotes are doubled for SQL literals, so O'Neil becomes O''Neil.
+                changeWord = _changeList(i).Replace("'", "''")
+                temp = temp.Replace(ChrW(0) & (i + 1).ToString & ChrW(0), changeWord)
+            Next
 
             Return temp
         Catch ex As Exception

@@ -11,6 +11,14 @@ Public Class ReplaceStringTests
     End Sub
 
     <Fact>
+    Public Sub ChangeStringLeavesTheHeaderInsideValues()
+        Dim sql As New ReplaceString("WHERE A = '$1' AND B = '$2'")
+        sql.ChangeList.Add("$5")
+        sql.ChangeList.Add("$1")
+        Assert.Equal("WHERE A = '$5' AND B = '$1'", sql.ChangeString())
+    End Sub
+
+    <Fact>
     Public Sub ChangeStringThrowsWhenAPlaceholderHasNoValue()
         Dim sql As New ReplaceString("WHERE A = '$1' AND B = '$2'")
         sql.ChangeList.Add("a")
