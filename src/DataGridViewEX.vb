@@ -162,15 +162,15 @@ Public Class DataGridViewEX
         Try
             Me.Cursor = Cursors.WaitCursor
             If _bolSelectedRow = True AndAlso Not _objBfr Is Nothing Then
-                Dim value As Integer = 0
+                Dim matchCount As Integer = 0
                 For i As Integer = 0 To RowCount - 1
                     For j As Integer = 0 To ColumnCount - 1
                         ' The count reaches ColumnCount only when every column matches, because
                         ' the first mismatch ends the inner loop.
                         If Not Convert.ToString(Rows(i).Cells(j).Value) = Convert.ToString(_objBfr(j)) Then Exit For
-                        value = value + 1
+                        matchCount = matchCount + 1
                     Next
-                    If value = ColumnCount Then
+                    If matchCount = ColumnCount Then
                         Rows(i).Selected = True
                         For k As Integer = 0 To ColumnCount - 1
                             ' CurrentCell has to be in a visible column, so the first visible one
@@ -187,7 +187,7 @@ Public Class DataGridViewEX
                         End If
                         Exit Sub
                     End If
-                    value = 0
+                    matchCount = 0
                 Next
             End If
         Catch ex As Exception
@@ -213,7 +213,7 @@ Public Class DataGridViewEX
             If RowCount > 0 AndAlso SelectedRows.Count > 0 Then
                 ReDim _objBfr(ColumnCount - 1)
                 For i As Integer = 0 To ColumnCount - 1
-                    _objBfr(i) = DirectCast(SelectedRows(0).Cells(i).Value, Object)
+                    _objBfr(i) = SelectedRows(0).Cells(i).Value
                 Next
             End If
         Catch ex As Exception
