@@ -102,8 +102,6 @@ Public Class MDB
     ''' <remarks></remarks>
     Public Function Execute(ByVal sql As String) As Int32
 
-        Dim result = Nothing
-
         Try
             'トランザクション中かどうかで、使用オブジェクトを切分け
             If _trans Is Nothing Then
@@ -112,10 +110,8 @@ Public Class MDB
                 _command = New OleDb.OleDbCommand(sql, _conn, _trans)
             End If
             '更新実行（Insert,update,Deleteなど）
-            result = _command.ExecuteNonQuery()
-
             ' ExecuteNonQuery returns the number of rows affected by Insert, Update or Delete.
-            Return Convert.ToInt32(result)
+            Return _command.ExecuteNonQuery()
 
         Catch ex As System.Exception
             Throw ex
